@@ -17,7 +17,6 @@ Public Class Form4
 
     'ブックの定義名と数式を一覧にする
     Private Sub Form4_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ListBox1.Items.Clear()
         For Each nameX As Object In applicationObject4.ActiveWorkbook.Names
             ListBox1.Items.Add(nameX.Name & vbTab & nameX.Value)
         Next

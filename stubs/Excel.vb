@@ -54,7 +54,10 @@ Namespace Microsoft.Office.Interop.Excel
             Do While text <> last
                 last = text
                 text = Regex.Replace(text, "[\p{L}_][\p{L}\p{N}_.]*",
-                    Function(m) If(ActiveWorkbook.Names.Find(m.Value) Is Nothing, m.Value, "(" & ActiveWorkbook.Names.Find(m.Value).Value.TrimStart("="c) & ")"))
+                    Function(m)
+                        Dim defined As Name = ActiveWorkbook.Names.Find(m.Value)
+                        Return If(defined Is Nothing, m.Value, "(" & defined.Value.TrimStart("="c) & ")")
+                    End Function)
             Loop
             Return New DataTable().Compute(text.TrimStart("="c), "")
         End Function
