@@ -115,7 +115,7 @@ Public Class XEvent
                     If (str1 = "") Then
                         appx.ActiveWorkbook.Names(tmpname).Delete()
                     Else
-                        myAppQ.ActiveWorkbook.Names.Add(tmpname, , , , , , , , , str1)
+                        myAppQ.ActiveWorkbook.Names.Add(tmpname, str1)
                     End If
                 End If
             Else

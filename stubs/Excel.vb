@@ -82,7 +82,8 @@ Namespace Microsoft.Office.Interop.Excel
             Return item.Name
         End Function
 
-        ' Stores or replaces the name, with the formula given as RefersToR1C1.
+        ' Stores or replaces the name, with the formula given as RefersTo or RefersToR1C1; the stand-in
+        ' converts no references, so both are kept as given.
         Public Function Add(Optional ByVal Name As Object = Nothing, Optional ByVal RefersTo As Object = Nothing, Optional ByVal Visible As Object = Nothing,
                             Optional ByVal MacroType As Object = Nothing, Optional ByVal ShortcutKey As Object = Nothing, Optional ByVal Category As Object = Nothing,
                             Optional ByVal NameLocal As Object = Nothing, Optional ByVal RefersToLocal As Object = Nothing, Optional ByVal CategoryLocal As Object = Nothing,
@@ -92,7 +93,7 @@ Namespace Microsoft.Office.Interop.Excel
                 added = New Name With {.Name = CStr(Name), .Parent = Me}
                 items.Add(added)
             End If
-            added.Value = CStr(RefersToR1C1)
+            added.Value = CStr(If(RefersTo, RefersToR1C1))
             Return added
         End Function
     End Class
