@@ -5,7 +5,6 @@ Public Class Form3
     Public Sub New()
         MyBase.New()
 
-        'change188-189
         'この呼び出しは、Windows フォーム デザイナで必要です。
         InitializeComponent()
 
@@ -85,7 +84,7 @@ Public Class Form3
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         TextBox3.Text = "EXIT"
-        Me.Close() 'change208-209
+        Me.Close()
     End Sub
 
     Private Sub Form3_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
