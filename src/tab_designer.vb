@@ -122,16 +122,13 @@ Public Class XEvent
                 '検索文字なし
                 If (str0_p.Length = 0) Then
                     'Case C 設定されている定義名表示
-                    Dim Num As Integer = 4
                     ' Slot 4 marks the name list window as open, so another bare marker does not
                     ' open a second window.
-                    If Get_MuxF(Num) = False Then
-                        Dim Form4 As New Form4
-                        Form4.send_appobj(myAppQ.Application)
-                        Form4.Show()
-                        Num = 4
-                        Dim Dat As Boolean = True
-                        Call Set_MuxF(Num, Dat)
+                    If Not Get_MuxF(4) Then
+                        Dim NameBoxform_form As New Form4
+                        NameBoxform_form.send_appobj(myAppQ.Application)
+                        NameBoxform_form.Show()
+                        Set_MuxF(4, True)
                     End If
 
                 Else
