@@ -58,7 +58,7 @@ Public Class XEvent
                     'Case A 名前設定をする 名前をシートに設定し入力フィールドを消去する
                     'Cellに数式を設定する
                     Try
-                        str0 = myAppQ.Application.ConvertFormula("=" + str0_s, Excel.XlReferenceStyle.xlA1, -4150L)
+                        str0 = myAppQ.Application.ConvertFormula("=" + str0_s, Excel.XlReferenceStyle.xlA1, Excel.XlReferenceStyle.xlR1C1)
                         ' If the conversion returns this value, the unconverted text is used, the
                         ' same as when it throws.
                         If (str0 = "-2146826273") Then
