@@ -6,7 +6,7 @@ Imports Microsoft.Office.Interop
 <GuidAttribute("7F1A35DD-3041-4672-AE9B-01B23A1F1248"), ProgIdAttribute("NameSetOnCell.Connect")> _
 Public Class Connect
 	Implements Extensibility.IDTExtensibility2
-	Private WithEvents MyCmdBar As CommandBarButton
+	Private WithEvents MyCmdButton As CommandBarButton
 	Private applicationObject As Object
 	Private addInInstance As Object
 
@@ -25,8 +25,8 @@ Public Class Connect
 	'切断時イベント
 	Public Sub OnBeginShutdown(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnBeginShutdown
 		On Error Resume Next
-		MyCmdBar.Delete()
-		MyCmdBar = Nothing
+		MyCmdButton.Delete()
+		MyCmdButton = Nothing
 	End Sub
 
 	Public Sub OnAddInsUpdate(ByRef custom As System.Array) Implements Extensibility.IDTExtensibility2.OnAddInsUpdate
@@ -204,10 +204,10 @@ Public Class Connect
 				End If
 			Next
 			If a_Command_Pos2 <> -1 Then
-				MyCmdBar = pCommandBarS.Controls("設定[セル上](&S)")
+				MyCmdButton = pCommandBarS.Controls("設定[セル上](&S)")
 			ElseIf a_Command_Pos1 <> -1 Then
-				MyCmdBar = pCommandBarS.Controls.Add(Type:=MsoControlType.msoControlButton, Before:=a_Command_Pos1)
-				With MyCmdBar
+				MyCmdButton = pCommandBarS.Controls.Add(Type:=MsoControlType.msoControlButton, Before:=a_Command_Pos1)
+				With MyCmdButton
 					.Caption = "設定[セル上](&S)"
 					.OnAction = "!<NameSetOnCell.Connect>"
 				End With
@@ -221,7 +221,7 @@ Public Class Connect
 		End Try
 
 	End Sub
-	Private Sub MyCmdBar_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles MyCmdBar.Click
+	Private Sub MyCmdButton_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles MyCmdButton.Click
 		If Not Get_MuxF(4) Then
 			Dim NameBoxform_form As New Form4
 			NameBoxform_form.send_appobj(applicationObject)
