@@ -184,29 +184,29 @@ Public Class Connect
 
 	End Function
 	Sub menuw()
-		Dim pCommandBarS As Object
-		Dim Spos As Object
-		Dim a_Command_Pos1, a_Command_Pos2 As Integer
+		Dim pNameMenu As Object
+		Dim pControl As Object
+		Dim QuoteIndex, ButtonIndex As Integer
 
 		Try
-			pCommandBarS = _
+			pNameMenu = _
 			  applicationObject.CommandBars("Worksheet Menu Bar"). _
 				Controls("挿入(&I)").Controls("名前(&N)")
 
-			a_Command_Pos1 = -1
-			a_Command_Pos2 = -1
-			For Each Spos In pCommandBarS.Controls
-				If Spos.Caption = "引用(&A)..." Then
-					a_Command_Pos1 = Spos.Index
+			QuoteIndex = -1
+			ButtonIndex = -1
+			For Each pControl In pNameMenu.Controls
+				If pControl.Caption = "引用(&A)..." Then
+					QuoteIndex = pControl.Index
 				End If
-				If Spos.Caption = "設定[セル上](&S)" Then
-					a_Command_Pos2 = Spos.Index
+				If pControl.Caption = "設定[セル上](&S)" Then
+					ButtonIndex = pControl.Index
 				End If
 			Next
-			If a_Command_Pos2 <> -1 Then
-				MyCmdButton = pCommandBarS.Controls("設定[セル上](&S)")
-			ElseIf a_Command_Pos1 <> -1 Then
-				MyCmdButton = pCommandBarS.Controls.Add(Type:=MsoControlType.msoControlButton, Before:=a_Command_Pos1)
+			If ButtonIndex <> -1 Then
+				MyCmdButton = pNameMenu.Controls("設定[セル上](&S)")
+			ElseIf QuoteIndex <> -1 Then
+				MyCmdButton = pNameMenu.Controls.Add(Type:=MsoControlType.msoControlButton, Before:=QuoteIndex)
 				With MyCmdButton
 					.Caption = "設定[セル上](&S)"
 					.OnAction = "!<NameSetOnCell.Connect>"
@@ -214,7 +214,7 @@ Public Class Connect
 			Else
 				MsgBox("メニューが追加できません(理由：メニューの構成が予想外)")
 			End If
-			pCommandBarS = Nothing
+			pNameMenu = Nothing
 
 		Catch excep As Exception
 			MsgBox("メニューが追加できません(理由：メニューの構成が予想外)")
