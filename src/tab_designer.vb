@@ -9,7 +9,7 @@ Public Class XEvent
     Const pSection As String = "DATA628"
     Const KeyStr As String = "DOC2R43"
 
-    Private Sub myAppQ_SheetChange_1(ByVal Sh As Object, ByVal Target As Excel.Range) Handles myAppQ.SheetChange
+    Private Sub myAppQ_SheetChange(ByVal Sh As Object, ByVal Target As Excel.Range) Handles myAppQ.SheetChange
         Dim strx As String
         Dim str0, str1, str0_p, str0_s As String
         Dim i As Integer
@@ -146,13 +146,13 @@ Public Class XEvent
 End Class
 
 Module Module2
-    Dim myAppW As New XEvent
+    Dim myXEvent As New XEvent
     Dim DoComponent As Boolean
     Public Sub Setup_App_XEvent(ByRef applicationObject As Object)
-        myAppW.myAppQ = applicationObject
+        myXEvent.myAppQ = applicationObject
     End Sub
     Public Sub Remove_App_XEvent()
-        myAppW.myAppQ = Nothing
+        myXEvent.myAppQ = Nothing
     End Sub
     Public Sub ChangeAnswerComponent(ByVal inpd As Boolean)
         DoComponent = inpd
